@@ -81,7 +81,7 @@ Namespace MISAZO.WindowController
                 ' Only these seven flags are reported; overlay and state image bits are masked
                 ' off.
                 Dim tvisTarget As P_TVIS = P_TVIS.TVIS_SELECTED Or P_TVIS.TVIS_CUT Or P_TVIS.TVIS_DROPHILITED Or P_TVIS.TVIS_BOLD Or P_TVIS.TVIS_EXPANDED Or P_TVIS.TVIS_EXPANDEDONCE Or P_TVIS.TVIS_EXPANDPARTIAL
-                Return WinAPI.SendMessage(Me.Owner.Owner.HWND, P_WM.TVM_GETITEMSTATE, Me.HTREEITEM, CType(tvisTarget, IntPtr)) And tvisTarget
+                Return WinAPI.SendMessage(Me.Owner.Owner.HWND, P_WM.TVM_GETITEMSTATE, Me.HTREEITEM, CType(tvisTarget, IntPtr)).ToInt32 And tvisTarget
             End Get
             Set(ByVal tvisInput As P_TVIS)
                 Dim tviInput As New TV_ITEM
