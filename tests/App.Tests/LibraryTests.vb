@@ -47,8 +47,8 @@ Public Class LibraryTests
     Public Sub L3_TabsAreListedRenamedAndFocused()
         Dim wtTab As WindowTab = mTop.GetChild("SysTabControl32", "").Tab
         Assert.Equal({"Tab 1", "Tab 2", "Tab 3"}, wtTab.Items.Select(Function(i) i.Text))
-        wtTab("Tab 2").Text = "Renamed"
-        Assert.Equal(1, wtTab(New Regex("^Ren")).Index)
+        wtTab("Tab 2").Text = "二番目のタブ"
+        Assert.Equal(1, wtTab(New Regex("^二番目")).Index)
         wtTab.Items(2).Focus()
         Assert.Equal(2, wtTab.FocusedIndex)
         wtTab.Items(1).Text = "Tab 2"
@@ -64,8 +64,8 @@ Public Class LibraryTests
         Assert.Null(wtviRoot.Parent)
         Assert.Empty(wtviChild.Items)
 
-        wtviChild.Text = "Leaf"
-        Assert.Equal({"Child 1", "Leaf"}, wtviRoot.Items.Select(Function(i) i.Text))
+        wtviChild.Text = "葉ノード"
+        Assert.Equal({"Child 1", "葉ノード"}, wtviRoot.Items.Select(Function(i) i.Text))
         wtviChild.Text = "Child 2"
 
         wtviRoot.Expanded = True
@@ -98,14 +98,14 @@ Public Class LibraryTests
         Dim fiCount As FieldInfo = GetType(ProcessMemoryAllocator).GetField("DicPidToHandleRefCount", BindingFlags.NonPublic Or BindingFlags.Static)
         Dim dCount As Dictionary(Of Integer, Integer) = fiCount.GetValue(Nothing)
         Dim rRect As New RECT With {.left = 1, .top = 2, .right = 3, .bottom = 4}
-        Using pmaText As New ProcessMemoryAllocator(mTop.PID, "abc")
+        Using pmaText As New ProcessMemoryAllocator(mTop.PID, "こんにちは")
             Using pmaRect As New ProcessMemoryAllocator(mTop.PID, rRect)
                 Assert.Equal(2, dCount(mTop.PID))
                 Assert.Equal(rRect, pmaRect.ReadObject())
                 pmaRect.Dispose()
                 pmaRect.Dispose()
                 Assert.Equal(1, dCount(mTop.PID))
-                Assert.Equal("abc", pmaText.ReadString())
+                Assert.Equal("こんにちは", pmaText.ReadString())
             End Using
         End Using
         Assert.False(dCount.ContainsKey(mTop.PID))

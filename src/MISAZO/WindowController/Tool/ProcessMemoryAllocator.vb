@@ -58,8 +58,9 @@ Namespace MISAZO.WindowController.Tool
         End Sub
 
         Public Sub New(ByVal iPID As Integer, ByVal sTarget As String)
-            ' Size is in bytes, two per character plus one; "abc" gives 7.
-            Me.New(iPID, sTarget.Length * 2 + 1)
+            ' Size is in bytes, the string as the Auto calls lay it out (UTF-16 where
+            ' SystemDefaultCharSize is 2, else UTF-8) plus one; "abc" gives 7 or 4.
+            Me.New(iPID, If(Marshal.SystemDefaultCharSize = 2, sTarget.Length * 2, Text.Encoding.UTF8.GetByteCount(sTarget)) + 1)
             Me.WriteObject(sTarget)
         End Sub
 
@@ -104,8 +105,8 @@ Namespace MISAZO.WindowController.Tool
                 If oTarget.GetType Is GetType(String) Then
                     '文字列の場合tは必要ない
                     iSize = Me.DataSize
-                    ' The local copy holds two bytes per character plus a terminator, so it covers
-                    ' the DataSize bytes written.
+                    ' The local copy holds the string in the same layout plus a terminator, so it
+                    ' covers the DataSize bytes written.
                     ipData = Marshal.StringToHGlobalAuto(oTarget)
                 Else
                     '非文字列の場合Marshalを使って下準備が必要
