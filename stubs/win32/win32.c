@@ -25,7 +25,7 @@
 
 #define MAXDATA (1 << 24)          /* largest block or transfer */
 #define MENU_BASE 0x100            /* hmenu = MENU_BASE + menu number */
-#define TREE_BASE 0x200            /* htreeitem = TREE_BASE + node number */
+#define TREE_BASE 0x7f0080000200LL /* htreeitem = TREE_BASE + node number, above 4 GB as on 64-bit */
 #define PROC_HANDLE 0x300          /* the one process handle */
 
 enum { ERROR_INVALID_HANDLE = 6, ERROR_NOT_ENOUGH_MEMORY = 8, ERROR_INVALID_PARAMETER = 87,

@@ -1,5 +1,6 @@
 Imports System.ComponentModel
 Imports System.Reflection
+Imports System.Runtime.InteropServices
 Imports System.Text.RegularExpressions
 Imports MISAZO.WindowController
 Imports MISAZO.WindowController.API
@@ -107,7 +108,24 @@ Public Class LibraryTests
                 Assert.Equal(1, dCount(mTop.PID))
                 Assert.Equal("こんにちは", pmaText.ReadString())
             End Using
+            Using pmaItem As New ProcessMemoryAllocator(mTop.PID, New MENUITEMINFO With {.wID = 101, .dwTypeData = "開く"})
+                Assert.Equal(101UI, CType(pmaItem.ReadObject(), MENUITEMINFO).wID)
+            End Using
         End Using
         Assert.False(dCount.ContainsKey(mTop.PID))
+
+        ' A short string in a larger block leaves the bytes after it as they were (zero).
+        Using pmaBlock As New ProcessMemoryAllocator(mTop.PID, 4096)
+            pmaBlock.WriteString("abc")
+            Dim ipHandle As IntPtr = WinAPI.OpenProcess(P_PROCESS.PROCESS_VM_READ, False, mTop.PID)
+            Dim ipBuffer As IntPtr = Marshal.AllocHGlobal(4096)
+            Dim bBlock(4095) As Byte
+            WinAPI.ReadProcessMemory(ipHandle, pmaBlock.DataPtr, ipBuffer, 4096, 0)
+            Marshal.Copy(ipBuffer, bBlock, 0, 4096)
+            Marshal.FreeHGlobal(ipBuffer)
+            WinAPI.CloseHandle(ipHandle)
+            Assert.Equal("abc", pmaBlock.ReadString())
+            Assert.All(bBlock.Skip(8), Sub(b) Assert.Equal(0, b))
+        End Using
     End Sub
 End Class

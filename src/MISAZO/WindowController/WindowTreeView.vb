@@ -13,7 +13,7 @@ Public Class WindowTreeView
             ' top-level nodes are listed, not children.
             Dim wItem As IntPtr = API.WinAPI.SendMessage(Me.Owner.HWND, API.P_WM.TVM_GETNEXTITEM, New IntPtr(0), IntPtr.Zero)
             ' A zero handle means there is no further sibling and ends the loop.
-            Do While wItem.ToInt32 > 1
+            Do While wItem <> IntPtr.Zero
                 vRet.Add(New WindowTreeViewItem(Me, wItem))
                 wItem = API.WinAPI.SendMessage(Me.Owner.HWND, API.P_WM.TVM_GETNEXTITEM, New IntPtr(1), wItem)
             Loop

@@ -21,16 +21,22 @@ Namespace MISAZO.WindowController.Tool
         Private PID As Integer
 #Region "コンストラクタ、デストラクタ"
         Public Sub New(ByVal iPID As Integer, ByVal tTyp As System.Type)
-            If DicPidToHandle.ContainsKey(iPID) = True Then
-                Me.ProcHANDLE = DicPidToHandle.Item(iPID)
-                DicPidToHandleRefCount.Item(iPID) += 1
-            Else
-                ' These rights are enough for VirtualAllocEx, ReadProcessMemory and
-                ' WriteProcessMemory. The handle is reused by later allocators for the same PID.
-                Me.ProcHANDLE = WinAPI.OpenProcess(P_PROCESS.PROCESS_VM_OPERATION Or P_PROCESS.PROCESS_VM_READ Or P_PROCESS.PROCESS_VM_WRITE, True, iPID)
-                DicPidToHandle.Add(iPID, Me.ProcHANDLE)
-                DicPidToHandleRefCount.Add(iPID, 1)
-            End If
+            ' The finalizer thread's Dispose changes the same dictionaries, hence the lock.
+            SyncLock DicPidToHandle
+                If DicPidToHandle.ContainsKey(iPID) = True Then
+                    Me.ProcHANDLE = DicPidToHandle.Item(iPID)
+                    DicPidToHandleRefCount.Item(iPID) += 1
+                Else
+                    ' These rights are enough for VirtualAllocEx, ReadProcessMemory and
+                    ' WriteProcessMemory. A handle that opened is reused by later allocators for
+                    ' the same PID.
+                    Me.ProcHANDLE = WinAPI.OpenProcess(P_PROCESS.PROCESS_VM_OPERATION Or P_PROCESS.PROCESS_VM_READ Or P_PROCESS.PROCESS_VM_WRITE, True, iPID)
+                    If Me.ProcHANDLE <> IntPtr.Zero Then
+                        DicPidToHandle.Add(iPID, Me.ProcHANDLE)
+                        DicPidToHandleRefCount.Add(iPID, 1)
+                    End If
+                End If
+            End SyncLock
             Me.PID = iPID
             Me.DataType = tTyp
             Me.DataSize = Marshal.SizeOf(Me.DataType)
@@ -38,14 +44,18 @@ Namespace MISAZO.WindowController.Tool
         End Sub
 
         Public Sub New(ByVal iPID As Integer, ByVal iSize As Integer)
-            If DicPidToHandle.ContainsKey(iPID) = True Then
-                Me.ProcHANDLE = DicPidToHandle.Item(iPID)
-                DicPidToHandleRefCount.Item(iPID) += 1
-            Else
-                Me.ProcHANDLE = WinAPI.OpenProcess(P_PROCESS.PROCESS_VM_OPERATION Or P_PROCESS.PROCESS_VM_READ Or P_PROCESS.PROCESS_VM_WRITE, True, iPID)
-                DicPidToHandle.Add(iPID, Me.ProcHANDLE)
-                DicPidToHandleRefCount.Add(iPID, 1)
-            End If
+            SyncLock DicPidToHandle
+                If DicPidToHandle.ContainsKey(iPID) = True Then
+                    Me.ProcHANDLE = DicPidToHandle.Item(iPID)
+                    DicPidToHandleRefCount.Item(iPID) += 1
+                Else
+                    Me.ProcHANDLE = WinAPI.OpenProcess(P_PROCESS.PROCESS_VM_OPERATION Or P_PROCESS.PROCESS_VM_READ Or P_PROCESS.PROCESS_VM_WRITE, True, iPID)
+                    If Me.ProcHANDLE <> IntPtr.Zero Then
+                        DicPidToHandle.Add(iPID, Me.ProcHANDLE)
+                        DicPidToHandleRefCount.Add(iPID, 1)
+                    End If
+                End If
+            End SyncLock
             Me.PID = iPID
             Me.DataType = Nothing
             Me.DataSize = iSize
@@ -83,16 +93,18 @@ Namespace MISAZO.WindowController.Tool
                 WinAPI.VirtualFreeEx(Me.ProcHANDLE, Me.DataPtr, 0, P_MEM.MEM_RELEASE)
                 Me.DataPtr = IntPtr.Zero
             End If
-            If Me.ProcHANDLE <> IntPtr.Zero Then
-                DicPidToHandleRefCount.Item(Me.PID) -= 1
-                ' The handle is closed only when the last allocator for this PID is disposed.
-                If DicPidToHandleRefCount.Item(Me.PID) = 0 Then
-                    WinAPI.CloseHandle(Me.ProcHANDLE)
-                    DicPidToHandle.Remove(Me.PID)
-                    DicPidToHandleRefCount.Remove(Me.PID)
+            SyncLock DicPidToHandle
+                If Me.ProcHANDLE <> IntPtr.Zero Then
+                    DicPidToHandleRefCount.Item(Me.PID) -= 1
+                    ' The handle is closed only when the last allocator for this PID is disposed.
+                    If DicPidToHandleRefCount.Item(Me.PID) = 0 Then
+                        WinAPI.CloseHandle(Me.ProcHANDLE)
+                        DicPidToHandle.Remove(Me.PID)
+                        DicPidToHandleRefCount.Remove(Me.PID)
+                    End If
+                    Me.ProcHANDLE = IntPtr.Zero
                 End If
-                Me.ProcHANDLE = IntPtr.Zero
-            End If
+            End SyncLock
         End Sub
 #End Region
 
@@ -104,21 +116,21 @@ Namespace MISAZO.WindowController.Tool
                 '※サイズを手動で指定する モードの場合
                 If oTarget.GetType Is GetType(String) Then
                     '文字列の場合tは必要ない
-                    iSize = Me.DataSize
-                    ' The local copy holds the string in the same layout plus a terminator, so it
-                    ' covers the DataSize bytes written.
+                    ' The local copy holds the string in the same layout plus a terminator. No more
+                    ' than that is written, and no more than DataSize.
+                    iSize = Math.Min(Me.DataSize, If(Marshal.SystemDefaultCharSize = 2, oTarget.Length * 2 + 2, Text.Encoding.UTF8.GetByteCount(CStr(oTarget)) + 1))
                     ipData = Marshal.StringToHGlobalAuto(oTarget)
                 Else
                     '非文字列の場合Marshalを使って下準備が必要
                     iSize = Marshal.SizeOf(oTarget.GetType)
                     ipData = Marshal.AllocHGlobal(Me.DataSize)
-                    Marshal.StructureToPtr(oTarget, ipData, True)
+                    Marshal.StructureToPtr(oTarget, ipData, False)
                 End If
             Else
                 'Typeを事前に指定してある場合は常に(マネージ)構造体を相手にすることになるのでMarshalを使って下準備を行う
                 iSize = Me.DataSize
                 ipData = Marshal.AllocHGlobal(Me.DataSize)
-                Marshal.StructureToPtr(oTarget, ipData, True)
+                Marshal.StructureToPtr(oTarget, ipData, False)
             End If
 
             WinAPI.WriteProcessMemory(Me.ProcHANDLE, Me.DataPtr, ipData, iSize, 0)
