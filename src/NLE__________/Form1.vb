@@ -152,6 +152,11 @@ Public Class Form1
     ''' green 92, blue 142.
     ''' </summary>
     Private Sub buttonbackcolor(ByVal number As Integer)
+        ' Shortcuts run the click handlers on the wait thread; the colours are set on the panel's.
+        If Me.InvokeRequired Then
+            Me.Invoke(New Action(Of Integer)(AddressOf buttonbackcolor), number)
+            Exit Sub
+        End If
         For i = 1 To 12
             Button(i).BackColor = ColorTranslator.FromOle(RGB(212, 208, 200))
         Next
@@ -394,18 +399,18 @@ Public Class Form1
             Exit Sub
         End If
 
-        ' デバイス取得終了
-        mDIDevKey.Unacquire()
-        mDIDevMouse.Unacquire()
-
         ' スレッド終了
         mExitThreadEvent.Set()
-        ' Disposal waits until the thread has left its loop, because OnKeyEvent reads mDIDevKey.
-        ' DoEvents keeps the window pumping meanwhile, which can last through a click's 200 ms
-        ' pause.
+        ' Unacquiring and disposal wait until the thread has left its loop, because OnKeyEvent
+        ' reads mDIDevKey. DoEvents keeps the window pumping meanwhile, which can last through a
+        ' click's 200 ms pause.
         While mEventWaitThread.IsAlive = True
             My.Application.DoEvents()
         End While
+
+        ' デバイス取得終了
+        mDIDevKey.Unacquire()
+        mDIDevMouse.Unacquire()
 
         ' 開放
         mDIDevKey.Dispose()

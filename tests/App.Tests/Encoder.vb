@@ -52,13 +52,7 @@ Public Class Encoder
 
     ''' <summary>Waits for a printed line, pumping this thread's window messages meanwhile.</summary>
     Public Function WaitFor(ByVal sLine As String, Optional ByVal iMilliseconds As Integer = 5000) As Boolean
-        Dim swWatch As Stopwatch = Stopwatch.StartNew()
-        While Not Lines().Contains(sLine)
-            If swWatch.ElapsedMilliseconds > iMilliseconds Then Return False
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        End While
-        Return True
+        Return Panel.WaitUntil(Function() Lines().Contains(sLine), iMilliseconds)
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -86,6 +80,17 @@ Public Module Panel
         fForm.Show()
         Application.DoEvents()
         Return fForm
+    End Function
+
+    ''' <summary>Waits until bDone gives True, pumping this thread's window messages meanwhile.</summary>
+    Public Function WaitUntil(ByVal bDone As Func(Of Boolean), Optional ByVal iMilliseconds As Integer = 5000) As Boolean
+        Dim swWatch As Stopwatch = Stopwatch.StartNew()
+        While Not bDone()
+            If swWatch.ElapsedMilliseconds > iMilliseconds Then Return False
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+        Return True
     End Function
 
     ''' <summary>The numbers of the buttons shown as on air.</summary>

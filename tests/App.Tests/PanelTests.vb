@@ -86,9 +86,14 @@ Public Class PanelTests
     <Fact>
     Public Sub P3_CtrlF11FiresScene11AndNotScene1()
         mForm = Panel.Open()
+        Dim iColourThread As Integer
+        AddHandler mForm.Button11.BackColorChanged, Sub(s, e) iColourThread = Threading.Thread.CurrentThread.ManagedThreadId
         Keys("keydown ctrl F11 sleep 0.1 keyup F11 ctrl")
         Assert.True(mEncoder.WaitFor("on air: Scene 11"))
-        Assert.Equal({11}, Panel.Highlighted(mForm))
+        Assert.True(Panel.WaitUntil(Function() Panel.Highlighted(mForm).SequenceEqual({11})))
+        Assert.Equal(Threading.Thread.CurrentThread.ManagedThreadId, iColourThread)
+        ' The click holds the wait thread for 200 ms after the highlight.
+        Threading.Thread.Sleep(200)
         Keys("keydown Control_R F1 sleep 0.1 keyup F1 Control_R")
         Assert.True(mEncoder.WaitFor("on air: Scene 1"))
         Assert.Equal({"on air: Scene 11", "on air: Scene 1"}, mEncoder.Lines())
