@@ -16,11 +16,11 @@ Public Class Form1
     ''' <summary>
     ''' Last scene switched to, from 1 to 12. It starts at 1.
     ''' </summary>
-    Dim seen As Integer = 1
+    Dim scene As Integer = 1
     ''' <summary>
     ''' True while CheckBox2 switches shortcuts off. Read on the wait thread.
     ''' </summary>
-    Dim flag As Boolean
+    Dim shortcutsDisabled As Boolean
 
     Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
 
@@ -162,7 +162,7 @@ Public Class Form1
         Next
 
         Button(number).BackColor = ColorTranslator.FromOle(RGB(2, 92, 142))
-        seen = number
+        scene = number
 
     End Sub
     ''' <summary>
@@ -184,7 +184,7 @@ Public Class Form1
             ' Holds the caller for 200 ms. When called from a shortcut, this also delays handling
             ' of the next key change.
             System.Threading.Thread.Sleep(200)
-            seen = 1
+            scene = 1
         Catch
 
         End Try
@@ -197,7 +197,7 @@ Public Class Form1
             win.SendMessage(CType(&HF5, MISAZO.WindowController.API.P_WM), New IntPtr(0), New IntPtr(0))
             buttonbackcolor(2)
             System.Threading.Thread.Sleep(200)
-            seen = 2
+            scene = 2
         Catch
 
         End Try
@@ -210,7 +210,7 @@ Public Class Form1
             win.SendMessage(CType(&HF5, MISAZO.WindowController.API.P_WM), New IntPtr(0), New IntPtr(0))
             buttonbackcolor(3)
             System.Threading.Thread.Sleep(200)
-            seen = 3
+            scene = 3
         Catch
 
         End Try
@@ -223,7 +223,7 @@ Public Class Form1
             win.SendMessage(CType(&HF5, MISAZO.WindowController.API.P_WM), New IntPtr(0), New IntPtr(0))
             buttonbackcolor(4)
             System.Threading.Thread.Sleep(200)
-            seen = 4
+            scene = 4
         Catch
 
         End Try
@@ -236,7 +236,7 @@ Public Class Form1
             win.SendMessage(CType(&HF5, MISAZO.WindowController.API.P_WM), New IntPtr(0), New IntPtr(0))
             buttonbackcolor(5)
             System.Threading.Thread.Sleep(200)
-            seen = 5
+            scene = 5
         Catch
 
         End Try
@@ -250,7 +250,7 @@ Public Class Form1
             win.SendMessage(CType(&HF5, MISAZO.WindowController.API.P_WM), New IntPtr(0), New IntPtr(0))
             buttonbackcolor(6)
             System.Threading.Thread.Sleep(200)
-            seen = 6
+            scene = 6
         Catch
 
         End Try
@@ -264,7 +264,7 @@ Public Class Form1
             win.SendMessage(CType(&HF5, MISAZO.WindowController.API.P_WM), New IntPtr(0), New IntPtr(0))
             buttonbackcolor(7)
             System.Threading.Thread.Sleep(200)
-            seen = 7
+            scene = 7
 
         Catch
         End Try
@@ -378,7 +378,7 @@ Public Class Form1
     'scene.cfgに記録
     Private Sub Button13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim writer As New System.IO.StreamWriter(My.Application.Info.DirectoryPath & "\scene.cfg", False, System.Text.Encoding.GetEncoding("shift_jis"))
-        writer.Write(seen)
+        writer.Write(scene)
         writer.Close()
         End
     End Sub
@@ -473,7 +473,7 @@ Public Class Form1
         Dim str As String = sb.ToString()
         ' The state is read before this check, so with CheckBox2 ticked each key change is still
         ' taken from the device, then ignored.
-        If flag = True Then
+        If shortcutsDisabled = True Then
             Exit Sub
         End If
         If (str.Contains("RightControl") = True And str.Contains("F2") = True) Then
@@ -618,7 +618,7 @@ Public Class Form1
     End Sub
 
     Private Sub CheckBox2_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox2.CheckedChanged
-        flag = CheckBox2.Checked
+        shortcutsDisabled = CheckBox2.Checked
     End Sub
 End Class
 End Namespace
