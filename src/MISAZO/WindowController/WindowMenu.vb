@@ -59,7 +59,7 @@ Public Class WindowMenu
 
                         WMI.Text = MII.dwTypeData
                     Else
-                        WMI.Text = MII.fType.ToString & ""
+                        WMI.Text = MII.fType.ToString
                     End If
 
                     ' SubMenu

@@ -9,13 +9,13 @@ Public Class WindowTreeView
         Get
             Dim vRet As New System.Collections.Generic.List(Of WindowTreeViewItem)
             ' Messages go to Owner.HWND, so Owner must be the tree view control itself. Flag 0
-            ' (TVGN_ROOT) gets the first root and flag 1 (TVGN_NEXT) the next sibling, so only
-            ' top-level nodes are listed, not children.
+            ' (TVGN_ROOT) gets the first root and TVGN_NEXT the next sibling, so only top-level
+            ' nodes are listed, not children.
             Dim wItem As IntPtr = API.WinAPI.SendMessage(Me.Owner.HWND, API.P_WM.TVM_GETNEXTITEM, New IntPtr(0), IntPtr.Zero)
             ' A zero handle means there is no further sibling and ends the loop.
             Do While wItem <> IntPtr.Zero
                 vRet.Add(New WindowTreeViewItem(Me, wItem))
-                wItem = API.WinAPI.SendMessage(Me.Owner.HWND, API.P_WM.TVM_GETNEXTITEM, New IntPtr(1), wItem)
+                wItem = API.WinAPI.SendMessage(Me.Owner.HWND, API.P_WM.TVM_GETNEXTITEM, API.P_TVI.TVGN_NEXT, wItem)
             Loop
             Return vRet
         End Get
@@ -23,9 +23,8 @@ Public Class WindowTreeView
     ''' <summary>選択状態フォーカスを保持しているノードを取得します。</summary>
     Public ReadOnly Property FocusedItem() As WindowTreeViewItem
         Get
-            ' Flag 9 is TVGN_CARET, the selected node; the result is zero when nothing is
-            ' selected.
-            Dim wItem As IntPtr = API.WinAPI.SendMessage(Me.Owner.HWND, API.P_WM.TVM_GETNEXTITEM, New IntPtr(9), IntPtr.Zero)
+            ' TVGN_CARET is the selected node; the result is zero when nothing is selected.
+            Dim wItem As IntPtr = API.WinAPI.SendMessage(Me.Owner.HWND, API.P_WM.TVM_GETNEXTITEM, API.P_TVGN.TVGN_CARET, IntPtr.Zero)
             If wItem = IntPtr.Zero Then Return Nothing
             Return New WindowTreeViewItem(Me, wItem)
         End Get
